@@ -423,6 +423,8 @@ Partial Public Class K8055
       If cardNumber > -1 And cardNumber < MAX_NUMBER_OF_CARDS Then
          ' CloseDevice takes no card number, so the card to close is selected first.
          SetCurrentDevice(cardNumber)
+         ' The driver's selection has changed, so the next activateCard selects its card again.
+         activeCard = -1
          connected_cards_array(cardNumber) = False
          increaseIoOperations()
          CloseDevice()
@@ -440,6 +442,7 @@ Partial Public Class K8055
          connected_cards_array(i) = False
          CloseDevice()
       Next
+      activeCard = -1
    End Sub
 
    ' Returns an integer which equals the version number of the DLL.
