@@ -45,6 +45,7 @@ Public Class K8055Tests
       Return File.ReadAllText(Path.Combine(boardsFolder, "card" & card & ".out")).Split(" "c).Select(AddressOf Integer.Parse).ToArray()
    End Function
 
+   ' Plugs in boards 0 and 1 and connects both in multiCardMode.
    Private Sub connectTwoBoards()
       board.multiCardMode = True
       plug(0) : plug(1)
