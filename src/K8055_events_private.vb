@@ -109,6 +109,11 @@ Partial Public Class K8055
       End If
    End Sub
 
+   ' The number of digital outputs of every card: 10 with DAC emulation, else 8.
+   Private Function digitalOutputsPerCard() As Integer
+      Return digitalOutputChannels.Length \ MAX_NUMBER_OF_CARDS
+   End Function
+
    ' Sets the digital channel _channel_ of the active card. _channel_ can range from 1 to 10.
    ' Channels 9 and 10 are the analog outputs 1 and 2, used as digital outputs.
    Private Sub setDigitalChannelWrapper(ByVal channel As Integer)

@@ -58,16 +58,15 @@ Partial Public Class K8055
       Dim byte_3_4 As Integer ' Bits 8 and 9 of _effect_, shifted to the right
       Dim channel3, channel4 As Integer ' values to write to the two analog outputs
 
-      If (activeCard <> destination_card) Then
-         activateCard(destination_card)
+      If (activeCard <> destination_card) AndAlso Not activateCard(destination_card) Then
+         ' No need to throw exception: activateCard() does this in case of an invalid card number.
+         Return
       End If
 
       ' Example: effect &H2A5 writes &HA5 to the digital outputs. Bits 8 and 9 give 2, so only the
       ' second analog output is switched on.
       writeByte = effect And &HFF ' Set the lower 8 bits equal to the I/O byte.
 
-      ' This method does not update digitalOutputChannels, so getDigitalOutput keeps returning the
-      ' states set by the other methods.
       increaseIoOperations()
       WriteAllDigital(writeByte)
 
@@ -92,6 +91,12 @@ Partial Public Class K8055
          ' same call.
          OutputAllAnalog(channel3, channel4)
       End If
+
+      ' In the cache too, bit i - 1 of _effect_ is output i of the card (outputs 9 and 10 only in DAC
+      ' emulation).
+      For i As Integer = 1 To digitalOutputsPerCard()
+         digitalOutputChannels(destination_card * digitalOutputsPerCard() + i - 1) = (effect And (1 << (i - 1))) > 0
+      Next
    End Sub
 
    Public Sub setAllDigitalOutputs()
@@ -111,9 +116,10 @@ Partial Public Class K8055
                   SetAnalogChannel(current_channel_on_card)
                Next
             End If
-            For current_channel_on_card = 1 To MAX_DIGITAL_OUTPUTS
-               ' Absolute index example: card 2 (currentCard 3), channel 1 gives 2 * 8 + 0 = 16.
-               digitalOutputChannels((currentCard - 1) * MAX_DIGITAL_OUTPUTS + current_channel_on_card - 1) = True
+            For current_channel_on_card = 1 To digitalOutputsPerCard()
+               ' Absolute index example: card 2 (currentCard 3), channel 1 gives 2 * 8 + 0 = 16, or
+               ' 2 * 10 + 0 = 20 in DAC emulation.
+               digitalOutputChannels((currentCard - 1) * digitalOutputsPerCard() + current_channel_on_card - 1) = True
             Next
          End If
       Next
@@ -122,26 +128,26 @@ Partial Public Class K8055
 
    Public Sub setAllDigitalOutputs(ByVal card As Integer)
       If isBetween(card, 0, MAX_NUMBER_OF_CARDS - 1) Then
-         For channel_of_card = 1 To MAX_DIGITAL_OUTPUTS
-            ' The absolute channel is card * 8 + channel_of_card, e.g. card 1, channel 3 is 11. An
-            ' invalid card number is ignored without an exception.
-            setDigitalOutput((card * MAX_DIGITAL_OUTPUTS) + channel_of_card)
+         For channel_of_card = 1 To digitalOutputsPerCard()
+            ' The absolute channel is card * 8 (10 in DAC emulation) + channel_of_card, e.g. card 1,
+            ' channel 3 is 11 (13). An invalid card number is ignored without an exception.
+            setDigitalOutput((card * digitalOutputsPerCard()) + channel_of_card)
          Next
       End If
    End Sub
 
    Public Sub clearAllDigitalOutputs(ByVal card As Integer)
       If isBetween(card, 0, MAX_NUMBER_OF_CARDS - 1) Then
-         For channel_of_card = 1 To MAX_DIGITAL_OUTPUTS
-            clearDigitalOutput((card * MAX_DIGITAL_OUTPUTS) + channel_of_card)
+         For channel_of_card = 1 To digitalOutputsPerCard()
+            clearDigitalOutput((card * digitalOutputsPerCard()) + channel_of_card)
          Next
       End If
    End Sub
 
    Public Sub toggleAllDigitalOutputs(ByVal card As Integer)
       If isBetween(card, 0, MAX_NUMBER_OF_CARDS - 1) Then
-         For channel_of_card = 1 To MAX_DIGITAL_OUTPUTS
-            toggleDigitalOutput((card * MAX_DIGITAL_OUTPUTS) + channel_of_card)
+         For channel_of_card = 1 To digitalOutputsPerCard()
+            toggleDigitalOutput((card * digitalOutputsPerCard()) + channel_of_card)
          Next
       End If
    End Sub
@@ -161,16 +167,16 @@ Partial Public Class K8055
                OutputAllAnalog(0, 0)
             End If
 
-            For current_channel_on_card = 1 To MAX_DIGITAL_OUTPUTS
-               digitalOutputChannels((currentCard - 1) * MAX_DIGITAL_OUTPUTS + current_channel_on_card - 1) = False
+            For current_channel_on_card = 1 To digitalOutputsPerCard()
+               digitalOutputChannels((currentCard - 1) * digitalOutputsPerCard() + current_channel_on_card - 1) = False
             Next
          End If
       Next
    End Sub
 
    Public Sub toggleAllDigitalOutputs()
-      ' One write per channel over the 32 absolute channels of four cards.
-      For i As Integer = 1 To 4 * MAX_DIGITAL_OUTPUTS
+      ' One write per channel over the 32 absolute channels of four cards (40 in DAC emulation).
+      For i As Integer = 1 To 4 * digitalOutputsPerCard()
          toggleDigitalOutput(i)
       Next
    End Sub
@@ -192,6 +198,11 @@ Partial Public Class K8055
          ' The cache answers only when polling is enabled, the cache is on, and at least one tick
          ' has run since the last connection. Otherwise the board is read.
          If (_timerEnabled And _cacheEnabled And Not _initState) Then
+            ' A single remapped card answers for card 0 from its own slots, as activateCard selects
+            ' it.
+            If remap_single_card_as_first AndAlso countConnectedCards() = 1 Then
+               Return digitalInputChannels(Array.IndexOf(connected_cards_array, True) * MAX_DIGITAL_INPUTS + channel - 1)
+            End If
             Return digitalInputChannels(channel - 1)
          Else
             Dim card, channel_of_card As Integer
@@ -216,10 +227,12 @@ Partial Public Class K8055
       ' Same condition as in getDigitalInput. The uncached path reads the currently selected card.
       If (_timerEnabled And _cacheEnabled And Not _initState) Then
          Dim result As Integer
+         ' The selected card's slots; card 0's while no card is selected.
+         Dim first_slot As Integer = Math.Max(activeCard, 0) * MAX_DIGITAL_INPUTS
 
          For i As Integer = 1 To MAX_DIGITAL_INPUTS
             ' If the channel is set in the cache, we shift the bit into the result integer.
-            If (digitalInputChannels(i - 1)) Then
+            If (digitalInputChannels(first_slot + i - 1)) Then
                ' Bit i - 1 holds channel i, so channels 1 and 3 closed give 1 + 4 = 5.
                result += CInt(Math.Pow(2, (i - 1)))
             End If
@@ -284,10 +297,11 @@ Partial Public Class K8055
       End If
    End Sub
 
-   Private Sub initializeConnection()
-      ' Drives the outputs to zero so the boards match the zeroed output caches.
-      clearAllAnalogOutputs()
-      clearAllDigitalOutputs()
+   Private Sub initializeConnection(ByVal card As Integer)
+      ' Drives the outputs of the card to zero so the board matches its zeroed output caches.
+      clearAnalogOutput(card * MAX_ANALOG_OUTPUTS + 1)
+      clearAnalogOutput(card * MAX_ANALOG_OUTPUTS + 2)
+      clearAllDigitalOutputs(card)
       ' Forces direct input reads until the next tick refreshes the cache.
       _initState = True
    End Sub
@@ -405,11 +419,10 @@ Partial Public Class K8055
          Dim result As Integer = OpenDevice(CardAddress)
          ' The card is recorded under the address the DLL returns.
          If isBetween(result, 0, MAX_NUMBER_OF_CARDS - 1) Then
-            activateCard(result)
-            initializeConnection()
-            ' Set after initializeConnection, so countConnectedCards does not yet include this
-            ' card while its outputs are cleared.
+            ' Set first, so remapping sends the clears of initializeConnection to this card alone.
             connected_cards_array(result) = True
+            activateCard(result)
+            initializeConnection(result)
             Return True
          Else
             Return False
@@ -556,9 +569,8 @@ Partial Public Class K8055
    ' Function name: setAllAnalogOutputsToValue(value)
    ' Comment: Sets all analog output channels to the value _value_. All remarks about setAnalogOutputToValue apply to this function.
    Public Sub setAllAnalogOutputsToValue(ByVal value As Integer)
-      ' This overload accepts 1 to 255, so a value of 0 throws.
-      If Not isBetween(value, 1, 255) Then
-         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 1 and {0}", 255))
+      If Not isBetween(value, 0, 255) Then
+         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and {0}", 255))
       End If
 
       If _use_DAC_emulation And Not (value = 0 Or value = 255) Then
@@ -582,7 +594,7 @@ Partial Public Class K8055
          If _use_DAC_emulation And Not (number = 0 Or number = 255) Then
             Throw New Exception("You have enabled EMULATE_DAC mode: you can only set the DAC outputs to the minimum or maxium values")
          End If
-         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 1 and 255"))
+         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and 255"))
       End If
    End Sub
 
@@ -604,9 +616,14 @@ Partial Public Class K8055
 
    Function readAnalogInput(ByVal channel As Integer) As Integer
       If isBetween(channel, 1, MAX_ANALOG_INPUTS) Then
-         ' This condition does not check _initState. Before the first tick after connecting, it
-         ' returns the cached value, initially 0.
-         If _timerEnabled And _cacheEnabled Then
+         ' Same condition as in getDigitalInput: until the first tick after connecting, the board is
+         ' read.
+         If _timerEnabled And _cacheEnabled And Not _initState Then
+            ' A single remapped card answers for card 0 from its own slots, as activateCard selects
+            ' it.
+            If remap_single_card_as_first AndAlso countConnectedCards() = 1 Then
+               Return analogInputChannels(Array.IndexOf(connected_cards_array, True) * MAX_ANALOG_INPUTS + channel - 1)
+            End If
             Return analogInputChannels(channel - 1)
          Else
             ' Determine what card the channel is on.

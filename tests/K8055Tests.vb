@@ -101,19 +101,27 @@ Public Class K8055Tests
 
    <Fact>
    Public Sub connect_opensAPluggedInBoardWithItsOutputsCleared()
-      Assert.False(board.connect(2))
+      Assert.False(board.connect(1))
       Assert.False(board.isConnected)
-      plug(0)
-      Assert.True(board.connect(0))
+      board.throwExceptionOnMissingCard = True
+      plug(2)
+      Assert.True(board.connect(2))
       board.setDigitalOutput(1)
       board.setAnalogOutputToValue(1, 9)
-      board.disconnect(0)
+      board.disconnect(2)
 
-      Assert.True(board.connect(0))
-      Assert.Equal({0, 0, 0}, outputs(0).Take(3))
+      Assert.True(board.connect(2))
+      Assert.Equal({0, 0, 0}, outputs(2).Take(3))
       Assert.True(board.isConnected)
-      Assert.True(board.isConnected(0))
+      Assert.True(board.isConnected(2))
       Assert.Equal(1, board.countConnectedCards())
+
+      ' A second board is cleared, and the first keeps its outputs.
+      board.setDigitalOutput(1)
+      board.multiCardMode = True
+      plug(0)
+      board.connect(0)
+      Assert.Equal({1, 0}, {outputs(2)(0), outputs(0)(0)})
    End Sub
 
    <Fact>
@@ -226,16 +234,27 @@ Public Class K8055Tests
       board.connect(0)
       board.setDigitalEffect(0, &H2A5)
       Assert.Equal({&HA5, 0, 0}, outputs(0).Take(3))
+      Assert.True(board.getDigitalOutput(3))
+      board.toggleDigitalOutput(1)
+      Assert.Equal(&HA4, outputs(0)(0))
 
       board.emulate_DAC_as_digital_outputs = True
       board.setDigitalEffect(3, &H1F0)
       Assert.Equal({&HF0, 255, 0}, outputs(0).Take(3))
+      Assert.True(board.getDigitalOutput(9))
+
+      ' A card that can't be selected gets nothing, and neither does the card selected before.
+      board.remap_single_card_as_first = False
+      board.setDigitalEffect(2, &HFF)
+      Assert.Equal(&HF0, outputs(0)(0))
    End Sub
 
    <Fact>
    Public Sub dacEmulation_makesTheAnalogOutputsChannels9And10()
-      plug(0)
+      board.multiCardMode = True
+      plug(0) : plug(3)
       board.connect(0)
+      board.connect(3)
       board.setAnalogOutputToValue(1, 100)
       board.emulate_DAC_as_digital_outputs = True
       Assert.Equal({0, 0, 0}, outputs(0).Take(3))
@@ -245,10 +264,22 @@ Public Class K8055Tests
       Assert.True(board.getDigitalOutput(10))
       board.setAllDigitalOutputs()
       Assert.Equal({255, 255, 255}, outputs(0).Take(3))
+      Assert.True(board.getDigitalOutput(40))
       board.clearDigitalOutput(9)
       Assert.Equal({255, 0, 255}, outputs(0).Take(3))
       board.clearAllDigitalOutputs()
       Assert.Equal({0, 0, 0}, outputs(0).Take(3))
+      Assert.False(board.getDigitalOutput(40))
+
+      ' Ten outputs a card: outputs 31 to 40 are board 3's.
+      board.setAllDigitalOutputs(3)
+      Assert.Equal({0, 0, 0, 255, 255, 255}, outputs(0).Take(3).Concat(outputs(3).Take(3)))
+      board.toggleAllDigitalOutputs(3)
+      board.toggleAllDigitalOutputs()
+      Assert.Equal({255, 255, 255, 255, 255, 255}, outputs(0).Take(3).Concat(outputs(3).Take(3)))
+      board.clearAllDigitalOutputs(3)
+      Assert.Equal({255, 255, 255, 0, 0, 0}, outputs(0).Take(3).Concat(outputs(3).Take(3)))
+      board.clearAllDigitalOutputs()
 
       board.setAnalogOutputToValue(2, 255)
       Assert.Throws(Of Exception)(Sub() board.setAnalogOutputToValue(1, 100))
@@ -266,6 +297,8 @@ Public Class K8055Tests
       Assert.Equal(5, board.getAllDigitalInputs())
       Dim inputs = board.getAllDigitalInputsAsArray()
       Assert.Equal({False, True, False, True, False, False, False, True, False, False, False}, inputs.Take(11))
+      startPolling(K8055.EventConfiguration.ALL_DIGITAL)
+      Assert.Equal(inputs, board.getAllDigitalInputsAsArray())
 
       Assert.Throws(Of ArgumentOutOfRangeException)(Function() board.getDigitalInput(6))
       Assert.Throws(Of ArgumentOutOfRangeException)(Function() board.getDigitalInput(0))
@@ -300,7 +333,7 @@ Public Class K8055Tests
       board.connect(0)
       Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAnalogOutputToValue(1, 256))
       Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAnalogOutputToValue(1, ""))
-      Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAllAnalogOutputsToValue(0))
+      Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAllAnalogOutputsToValue(-1))
       Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAllAnalogOutputsToValue(""))
       Assert.Throws(Of ArgumentOutOfRangeException)(Sub() board.setAnalogOutputToMax(9))
       Assert.Throws(Of ArgumentException)(Function() board.getAnalogOutput(9))
@@ -386,11 +419,21 @@ Public Class K8055Tests
       board.cacheEnabled = False
       Assert.False(board.getDigitalInput(1))
       Assert.Equal(0, board.readAnalogInput(1))
+
+      ' A single board at another address answers for board 0, from its own cached inputs.
+      board.cacheEnabled = True
+      board.disconnect(0)
+      plug(2, "2 0 30 0 0")
+      board.connect(2)
+      waitForReadCycle()
+      Assert.True(board.getDigitalInput(2))
+      Assert.Equal(30, board.readAnalogInput(2))
    End Sub
 
    <Fact>
    Public Sub countedHardwareOperations_growsByTheDriverCalls()
       connectTwoBoards()
+      board.activateCard(0)
       Dim operations = board.counted_Hardware_Operations
       board.setDigitalOutput(1)
       Assert.Equal(operations + 1UL, board.counted_Hardware_Operations)
