@@ -38,9 +38,9 @@ Partial Public Class K8055
                      ReadAllAnalog(newValues(0), newValues(1))
                      increaseIoOperations ' Analog read is done
 
-                     For j As Integer = 1 To 2
+                     For j As Integer = 1 To MAX_ANALOG_INPUTS
                         ' Determine absolute channel number
-                        Dim absolute_channel_id As Integer = (card - 1) * 2 + (j - 1)
+                        Dim absolute_channel_id As Integer = (card - 1) * MAX_ANALOG_INPUTS + (j - 1)
                         ' Any difference, even a single step, counts as a change.
                         analog_input_changed(absolute_channel_id) = (newValues(j - 1) <> analogInputChannels(absolute_channel_id))
                         analogInputChannels(absolute_channel_id) = newValues(j - 1) ' Cache the value, so it is set as the current state.
@@ -119,20 +119,20 @@ Partial Public Class K8055
    Private Sub setDigitalChannelWrapper(ByVal channel As Integer)
       increaseIoOperations()
       ' Channels 1 to 8 are digital outputs; 9 and 10 become analog outputs 1 and 2.
-      If channel < 9 Then
+      If channel <= MAX_DIGITAL_OUTPUTS Then
          SetDigitalChannel(channel)
       Else
-         SetAnalogChannel(channel - 8)
+         SetAnalogChannel(channel - MAX_DIGITAL_OUTPUTS)
       End If
    End Sub
 
    ' See comments for the setDigitalChannelWrapper() function
    Private Sub clearDigitalChannelWrapper(ByVal channel As Integer)
       increaseIoOperations()
-      If channel < 9 Then
+      If channel <= MAX_DIGITAL_OUTPUTS Then
          ClearDigitalChannel(channel)
       Else
-         ClearAnalogChannel(channel - 8)
+         ClearAnalogChannel(channel - MAX_DIGITAL_OUTPUTS)
       End If
    End Sub
 

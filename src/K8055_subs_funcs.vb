@@ -78,12 +78,12 @@ Partial Public Class K8055
 
          ' If bit 0 is set in the section, set the first analog output on
          If (byte_3_4 And 1) > 0 Then
-            channel3 = 255
+            channel3 = MAX_DAC_STEPS
          End If
 
          ' If bit 1 in the same section is set, set the second analog output on
          If (byte_3_4 And 2) > 0 Then
-            channel4 = 255
+            channel4 = MAX_DAC_STEPS
          End If
 
          increaseIoOperations()
@@ -109,7 +109,7 @@ Partial Public Class K8055
             increaseIoOperations()
             SetAllDigital()
             If _use_DAC_emulation Then
-               For current_channel_on_card = 1 To 2
+               For current_channel_on_card = 1 To MAX_ANALOG_OUTPUTS
                   increaseIoOperations()
                   ' In DAC emulation both analog outputs go to their maximum, standing for digital
                   ' outputs 9 and 10.
@@ -176,7 +176,7 @@ Partial Public Class K8055
 
    Public Sub toggleAllDigitalOutputs()
       ' One write per channel over the 32 absolute channels of four cards (40 in DAC emulation).
-      For i As Integer = 1 To 4 * digitalOutputsPerCard()
+      For i As Integer = 1 To MAX_NUMBER_OF_CARDS * digitalOutputsPerCard()
          toggleDigitalOutput(i)
       Next
    End Sub
@@ -338,14 +338,14 @@ Partial Public Class K8055
          Case channelType.ANALOG_INPUT, _
               channelType.ANALOG_OUTPUT
             ' Both types of analog channels are equally large in total (2 channels on every card).
-            channel_offset = 2
+            channel_offset = MAX_ANALOG_OUTPUTS
          Case channelType.DIGITAL_INPUT
-            channel_offset = 5
+            channel_offset = MAX_DIGITAL_INPUTS
          Case channelType.DIGITAL_OUTPUT
             If _use_DAC_emulation Then
                channel_offset = 10
             Else
-               channel_offset = 8
+               channel_offset = MAX_DIGITAL_OUTPUTS
             End If
       End Select
 
@@ -366,7 +366,7 @@ Partial Public Class K8055
       If remap_single_card_as_first Then
          If (countConnectedCards() = 1) Then
             ' With a single connected card, every request goes to that card.
-            For i As Integer = 0 To 3
+            For i As Integer = 0 To MAX_NUMBER_OF_CARDS - 1
                If connected_cards_array(i) Then
                   number = i
                End If
@@ -467,13 +467,13 @@ Partial Public Class K8055
    Public Sub setAllAnalogOutputsToMax()
       ' Absolute channels 1 and 2 are the analog outputs of card 0, or of the single card when
       ' remapping applies.
-      For i As Integer = 1 To 2
+      For i As Integer = 1 To MAX_ANALOG_OUTPUTS
          setAnalogOutputToMax(i)
       Next
    End Sub
 
    Public Sub clearAllAnalogOutputs()
-      For i As Integer = 1 To 2
+      For i As Integer = 1 To MAX_ANALOG_OUTPUTS
          clearAnalogOutput(i)
       Next
    End Sub
@@ -486,8 +486,7 @@ Partial Public Class K8055
       If (activateCard(card)) Then
          increaseIoOperations()
          SetAnalogChannel(channel_of_card)
-         ' 255 is MAX_DAC_STEPS, the cached full-scale value.
-         analogOutputChannels(channel - 1) = 255
+         analogOutputChannels(channel - 1) = MAX_DAC_STEPS
       Else
          ' No need to throw exception: activateCard() does this in case of an invalid card number.
       End If
@@ -547,11 +546,11 @@ Partial Public Class K8055
 
       ' TryParse fails on Nothing, an empty string or non-numeric text, and each of these throws
       ' ArgumentOutOfRangeException here.
-      If Not Integer.TryParse(value, number) OrElse number < 0 OrElse number > 255 Then
+      If Not Integer.TryParse(value, number) OrElse number < 0 OrElse number > MAX_ADC_STEPS Then
          Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 1 and {0}", MAX_ADC_STEPS))
       End If
 
-      If _use_DAC_emulation And Not (number = 0 Or number = 255) Then
+      If _use_DAC_emulation And Not (number = 0 Or number = MAX_ADC_STEPS) Then
          Throw New Exception("You have enabled EMULATE_DAC mode: you can only set the DAC outputs to the minimum or maxium values")
       End If
 
@@ -569,11 +568,11 @@ Partial Public Class K8055
    ' Function name: setAllAnalogOutputsToValue(value)
    ' Comment: Sets all analog output channels to the value _value_. All remarks about setAnalogOutputToValue apply to this function.
    Public Sub setAllAnalogOutputsToValue(ByVal value As Integer)
-      If Not isBetween(value, 0, 255) Then
-         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and {0}", 255))
+      If Not isBetween(value, 0, MAX_ADC_STEPS) Then
+         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and {0}", MAX_ADC_STEPS))
       End If
 
-      If _use_DAC_emulation And Not (value = 0 Or value = 255) Then
+      If _use_DAC_emulation And Not (value = 0 Or value = MAX_ADC_STEPS) Then
          Throw New Exception("You have enabled EMULATE_DAC mode: you can only set the DAC outputs to the minimum or maxium values")
       End If
 
@@ -588,10 +587,10 @@ Partial Public Class K8055
       Dim number As Integer
 
       ' The parsed number is passed on, so the range check of the Integer overload applies.
-      If Integer.TryParse(value, number) AndAlso number >= 0 AndAlso number <= 255 Then
+      If Integer.TryParse(value, number) AndAlso number >= 0 AndAlso number <= MAX_ADC_STEPS Then
          setAllAnalogOutputsToValue(number)
       Else
-         If _use_DAC_emulation And Not (number = 0 Or number = 255) Then
+         If _use_DAC_emulation And Not (number = 0 Or number = MAX_ADC_STEPS) Then
             Throw New Exception("You have enabled EMULATE_DAC mode: you can only set the DAC outputs to the minimum or maxium values")
          End If
          Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and 255"))
