@@ -55,8 +55,8 @@ Partial Public Class K8055
       End If
 
       Dim writeByte As Integer
-      Dim byte_3_4 As Integer ' Bits 8 and 9 of _effect_, shifted to the right
-      Dim channel3, channel4 As Integer ' values to write to the two analog outputs
+      Dim bits_8_and_9 As Integer ' Bits 8 and 9 of _effect_, shifted to the right
+      Dim analogValue1, analogValue2 As Integer ' values to write to the two analog outputs
 
       If (activeCard <> destination_card) AndAlso Not activateCard(destination_card) Then
          ' No need to throw exception: activateCard() does this in case of an invalid card number.
@@ -73,23 +73,23 @@ Partial Public Class K8055
       If emulate_DAC_as_digital_outputs Then ' When emulate_DAC is active, the analog outputs are switched as digital outputs 9 and 10
          ' &H300 keeps bits 8 and 9. Shifting by MAX_DIGITAL_OUTPUTS (8) moves them to bits 0 and
          ' 1.
-         byte_3_4 = (effect And &H300) >> MAX_DIGITAL_OUTPUTS ' Extract bit 8 and 9 by zeroing all other elements, 
+         bits_8_and_9 = (effect And &H300) >> MAX_DIGITAL_OUTPUTS ' Extract bit 8 and 9 by zeroing all other elements, 
          ' Then shift right by the number of bits of MAX_DIGITAL_OUTPUTS.
 
          ' If bit 0 is set in the section, set the first analog output on
-         If (byte_3_4 And 1) > 0 Then
-            channel3 = MAX_DAC_STEPS
+         If (bits_8_and_9 And 1) > 0 Then
+            analogValue1 = MAX_DAC_STEPS
          End If
 
          ' If bit 1 in the same section is set, set the second analog output on
-         If (byte_3_4 And 2) > 0 Then
-            channel4 = MAX_DAC_STEPS
+         If (bits_8_and_9 And 2) > 0 Then
+            analogValue2 = MAX_DAC_STEPS
          End If
 
          increaseIoOperations()
-         ' channel3 and channel4 start at 0, so a clear bit switches its analog output off in the
-         ' same call.
-         OutputAllAnalog(channel3, channel4)
+         ' analogValue1 and analogValue2 start at 0, so a clear bit switches its analog output off
+         ' in the same call.
+         OutputAllAnalog(analogValue1, analogValue2)
       End If
 
       ' In the cache too, bit i - 1 of _effect_ is output i of the card (outputs 9 and 10 only in DAC
@@ -206,7 +206,7 @@ Partial Public Class K8055
             Return digitalInputChannels(channel - 1)
          Else
             Dim card, channel_of_card As Integer
-            getChannelInformation(channel, channelType.DIGITAL_OUTPUT, card, channel_of_card)
+            getChannelInformation(channel, channelType.DIGITAL_INPUT, card, channel_of_card)
             If Me.activateCard(card) Then
                increaseIoOperations()
                Return ReadDigitalChannel(channel_of_card)
@@ -251,15 +251,15 @@ Partial Public Class K8055
       ' Size 21, and index 0 stays False. Card i, input j is at i * 5 + j, so card 1, input 2 is
       ' index 7.
       Dim result() As Boolean = New Boolean(MAX_NUMBER_OF_CARDS * MAX_DIGITAL_INPUTS) {} ' Channels are stored from index 1 up to 20.
-      Dim temp As Integer
+      Dim cardInputs As Integer
 
       For i As Integer = 0 To MAX_NUMBER_OF_CARDS - 1
          If connected_cards_array(i) Then
             ' Selects the card so that an uncached getAllDigitalInputs reads this card.
             activateCard(i)
-            temp = getAllDigitalInputs()
+            cardInputs = getAllDigitalInputs()
             For j As Integer = 1 To MAX_DIGITAL_INPUTS
-               result((i * MAX_DIGITAL_INPUTS) + j) = ((temp And CInt(Math.Pow(2, j - 1))) > 0)
+               result((i * MAX_DIGITAL_INPUTS) + j) = ((cardInputs And CInt(Math.Pow(2, j - 1))) > 0)
             Next
          End If
       Next
