@@ -92,7 +92,7 @@ Partial Public Class K8055
 
    Private Sub increaseIoOperations()
       ' Counts DLL calls, one per call, whatever their size.
-      counted_IO_operations = Me.counted_IO_operations + 1
+      counted_IO_operations += 1
    End Sub
 
    ' Clears all outputs and resizes the digital output array: with DAC emulation every card has 10 digital outputs, else 8.

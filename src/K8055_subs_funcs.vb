@@ -593,7 +593,7 @@ Partial Public Class K8055
          If _use_DAC_emulation And Not (number = 0 Or number = MAX_ADC_STEPS) Then
             Throw New Exception("You have enabled EMULATE_DAC mode: you can only set the DAC outputs to the minimum or maxium values")
          End If
-         Throw New ArgumentOutOfRangeException(String.Format("Incorrect analog value specified: Specify a value between 0 and 255"))
+         Throw New ArgumentOutOfRangeException("Incorrect analog value specified: Specify a value between 0 and 255")
       End If
    End Sub
 
